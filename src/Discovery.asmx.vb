@@ -156,7 +156,7 @@ Public Class Discovery
 	Private Function getWebServiceAssemblyFolder() As String
 		' Reads the "WSEFolder" application setting; this is the folder the loader scans for
 		' modules.
-		Return Configuration.ConfigurationSettings.AppSettings("WSEFolder")
+		Return System.Configuration.ConfigurationSettings.AppSettings("WSEFolder")
 
 	End Function
 
