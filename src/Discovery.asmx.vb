@@ -63,16 +63,18 @@ Public Class Discovery
 
 		Dim sb As New System.Text.StringBuilder
 
-		initLoader()
-		sb.Append("<WSE>")
-		sb.Append("<SERVICES>")
+		Try
+			initLoader()
+			sb.Append("<WSE>")
+			sb.Append("<SERVICES>")
 
-		addServicePayload(sb)
+			addServicePayload(sb)
 
-		sb.Append("</SERVICES>")
-		sb.Append("</WSE>")
-
-		cleanup()
+			sb.Append("</SERVICES>")
+			sb.Append("</WSE>")
+		Finally
+			cleanup()
+		End Try
 
 		Return sb.ToString
 	End Function

@@ -12,6 +12,19 @@ Public Class DiscoveryTests
 			"</SERVICE></SERVICES></WSE>", New Discovery().GetAllServiceInfo())
 	End Sub
 
+	<Fact> Public Sub GetAllServiceInfoUnloadsTheModulesWhenALoaderCallFails()
+		Dim sBroken As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, System.Configuration.ConfigurationSettings.AppSettings("WSEFolder"), "broken.dll")
+		Dim oDiscovery As New Discovery
+
+		IO.File.WriteAllText(sBroken, "not an assembly")
+		Try
+			Assert.ThrowsAny(Of Exception)(Function() oDiscovery.GetAllServiceInfo())
+		Finally
+			IO.File.Delete(sBroken)
+		End Try
+		Assert.Null(GetType(Discovery).GetField("moLoader", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(oDiscovery))
+	End Sub
+
 	<Fact> Public Sub LoaderPassesOverFoldersAndAssembliesWithoutModules()
 		Dim sFolder As String = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())
 		Dim oLoader As New CWSELoader
