@@ -12,7 +12,7 @@ Public Class Discovery
 	Private Const WSE_ID_WEALTHPOINT As String = "E3DD510A-682D-498e-8C83-8BB21918EBD1"
 	Private Const WSE_ID_SAMPLE As String = "53AA6219-C4B5-4eb1-A648-49B88B1C3249"
 
-	Private Const WSE_VER_WALTHPOINT As String = "1.0"
+	Private Const WSE_VER_WEALTHPOINT As String = "1.0"
 	Private Const WSE_VER_SAMPLE As String = "1.0"
 
 	Private Const WSE_NAME_WEALTHPOINT As String = "WealthPoint"
