@@ -134,7 +134,7 @@ Public Class Discovery
 		' Requirement indexes start at 1; with none, VERSIONREQUIREMENTS stays empty.
 		For i = 1 To moLoader.productIsRequirementCount(sID)
 			sb.Append("<VERSIONREQUIREMENT>")
-			sb.Append(CStr(moLoader.getProductIsRequirementCheck(sID, i)))
+			sb.Append(moLoader.getProductIsRequirementCheck(sID, i))
 			sb.Append("</VERSIONREQUIREMENT>")
 		Next
 
